@@ -1,0 +1,42 @@
+Public Class ProgressForm2
+    Private ReadOnly _progress As IProgress(Of ProgressInfo)
+
+    ''' <summary>
+    ''' プログレスバー(ダイアログ２:バーなし)
+    ''' </summary>
+    ''' <param name="pTitle">タイトル</param>
+    Sub New(ByVal pTitle As String)
+
+        ' この呼び出しは、Windows フォーム デザイナで必要です。
+        InitializeComponent()
+
+        'タイトル
+        Me.Text = pTitle
+
+        ' 表示更新用 Progress を作成
+        _progress = New Progress(Of ProgressInfo)(
+        Sub(info)
+            ' Progress posts this handler to the thread that created the form, so Report can be
+            ' called from background work.
+            Dim lbls As Label() = {LblMsg1, LblMsg2, LblMsg3, LblMsg4, LblMsg5}
+            For i = 0 To lbls.Length - 1
+                ' Messages past the fifth are dropped, and a line with no message is blanked.
+                If info.Messages IsNot Nothing AndAlso i < info.Messages.Length Then
+                    lbls(i).Text = info.Messages(i)
+                Else
+                    lbls(i).Text = ""
+                End If
+                lbls(i).Refresh()
+            Next
+        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' プログレス更新用インターフェース
+    ''' </summary>
+    Public ReadOnly Property Progress As IProgress(Of ProgressInfo)
+        Get
+            Return Me._progress
+        End Get
+    End Property
+End Class
