@@ -45,7 +45,8 @@ Public Class LogCom
                     ' Fixed-width digit strings compare correctly as text. The digit check keeps
                     ' <app>.log, whose slice is ".log".
                     If FileYmd Like "########" And FileYmd <= GoseiYmd Then
-                        My.Computer.FileSystem.DeleteFile(bfFiles(f).FullName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                        ' FileIO.FileSystem directly: Mono's My.Computer proxy of this overload deletes a folder instead.
+                        FileIO.FileSystem.DeleteFile(bfFiles(f).FullName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                     End If
                 Next f
             End If

@@ -44,14 +44,14 @@ Public Class MailCom
         req.ContentLength = PostArray.Length
         req.Timeout = 30000              ' (ミリ秒)
         req.ReadWriteTimeout = 30000      ' (ミリ秒)
-        Using postDataStream As IO.Stream = req.GetRequestStream()
+        Using postDataStream As System.IO.Stream = req.GetRequestStream()
             ' 送信するデータをリクエストのストリームに書き込む
             postDataStream.Write(PostArray, 0, PostArray.Length)
         End Using
 
         Dim resStr As String
         Using res As WebResponse = req.GetResponse()
-            Using resSt As New IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8)
+            Using resSt As New System.IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8)
                 ' 応答データの本文を取得
                 resStr = resSt.ReadToEnd().Trim()
             End Using
