@@ -24,10 +24,11 @@ Public Class RoundingComTests
     <InlineData("-123.451", "-123.46", "-123.45", "-123.45")>
     <InlineData("0.125", "0.13", "0.12", "0.13")>
     Public Sub RoundsToTwoPlaces(value As String, up As String, down As String, nearest As String)
-        Dim v = Decimal.Parse(value, Globalization.CultureInfo.InvariantCulture)
-        Assert.Equal(Decimal.Parse(up, Globalization.CultureInfo.InvariantCulture), rc.RoundUp(v, 2))
-        Assert.Equal(Decimal.Parse(down, Globalization.CultureInfo.InvariantCulture), rc.RoundDown(v, 2))
-        Assert.Equal(Decimal.Parse(nearest, Globalization.CultureInfo.InvariantCulture), rc.Round(v, 2))
-        Assert.Equal(CDbl(Decimal.Parse(down, Globalization.CultureInfo.InvariantCulture)), rc.ToRoundDown(CDbl(v), 2))
+        Dim dec = Function(text As String) Decimal.Parse(text, Globalization.CultureInfo.InvariantCulture)
+        Dim v = dec(value), truncated = dec(down)
+        Assert.Equal(dec(up), rc.RoundUp(v, 2))
+        Assert.Equal(truncated, rc.RoundDown(v, 2))
+        Assert.Equal(dec(nearest), rc.Round(v, 2))
+        Assert.Equal(CDbl(truncated), rc.ToRoundDown(CDbl(v), 2))
     End Sub
 End Class
