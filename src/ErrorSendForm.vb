@@ -106,6 +106,8 @@ Partial Friend Class ErrorSendForm
             Else
                 strSubject = "エラー報告"
             End If
+            ' Disabled while the mail is on its way, so a second click can't send it again.
+            cmdSendErrLog.Enabled = False
             Await SendMail.SmtpSend(
                                 _SmtpInfo.smtpServer,
                                 _SmtpInfo.smtpPortNo,
@@ -124,6 +126,7 @@ Partial Friend Class ErrorSendForm
             End If
             Me.Close()
         Catch ex As Exception
+            cmdSendErrLog.Enabled = True
             MessageBox.Show(Me, "例外が発生しました。ErrorSendForm.SendMailErrLog" & vbNewLine & ex.Message, _AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub

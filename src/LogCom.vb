@@ -5,6 +5,8 @@ Public Class LogCom
     Private _AppName As String
     Private _LogDir As String
     Private _PgLogDir As String
+    ' Writers take turns: a second open of a file another thread is appending to fails, losing its line.
+    Private Shared ReadOnly _WriteLock As New Object
 
     Public Sub New(pAppName As String)
         _AppName = pAppName
@@ -73,9 +75,11 @@ Public Class LogCom
                 Dim LogFile As String
                 LogFile = _LogDir & "\" & _AppName & Mid(dt, 1, 8) & ".log"
                 ' Characters not in Shift_JIS are not kept as written.
-                Using sw As New System.IO.StreamWriter(LogFile, True, System.Text.Encoding.GetEncoding("shift_jis"))
-                    sw.Write(DtStr)
-                End Using
+                SyncLock _WriteLock
+                    Using sw As New System.IO.StreamWriter(LogFile, True, System.Text.Encoding.GetEncoding("shift_jis"))
+                        sw.Write(DtStr)
+                    End Using
+                End SyncLock
             End If
         Catch ex As System.Exception
             Try
@@ -115,10 +119,12 @@ Public Class LogCom
                 Dim naiyoW As String
                 naiyoW = "[" & Mid(dt, 9, 2) & ":" & Mid(dt, 11, 2) & ":" & Mid(dt, 13, 2) & "] " & pNaiyo
                 Dim FNum As Integer
-                FNum = FreeFile()
-                Call FileOpen(FNum, _LogDir & "\" & _AppName & Mid(dt, 1, 8) & "_" & pThreadNo & ".log", OpenMode.Append)
-                Call PrintLine(FNum, (naiyoW))
-                Call FileClose(FNum)
+                SyncLock _WriteLock
+                    FNum = FreeFile()
+                    Call FileOpen(FNum, _LogDir & "\" & _AppName & Mid(dt, 1, 8) & "_" & pThreadNo & ".log", OpenMode.Append)
+                    Call PrintLine(FNum, (naiyoW))
+                    Call FileClose(FNum)
+                End SyncLock
             End If
         Catch ex As System.Exception
 
@@ -139,10 +145,12 @@ Public Class LogCom
                 Dim DtStr As String
                 DtStr = "[" & Mid(dt, 9, 2) & ":" & Mid(dt, 11, 2) & ":" & Mid(dt, 13, 2) & "] " & pNaiyo
                 Dim FNum As Integer
-                FNum = FreeFile()
-                Call FileOpen(FNum, _LogDir & "\" & _AppName & ".log", OpenMode.Append)
-                Call PrintLine(FNum, (DtStr))
-                Call FileClose(FNum)
+                SyncLock _WriteLock
+                    FNum = FreeFile()
+                    Call FileOpen(FNum, _LogDir & "\" & _AppName & ".log", OpenMode.Append)
+                    Call PrintLine(FNum, (DtStr))
+                    Call FileClose(FNum)
+                End SyncLock
             End If
         Catch ex As System.Exception
 
