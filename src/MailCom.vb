@@ -18,7 +18,7 @@ Public Class MailCom
         Dim appName As String = If(asm?.GetName().Name, "")
         Dim appVer As String = If(asm?.GetName().Version.ToString(), "")
 
-        Dim PostArraybf() As String =
+        Dim PostFields() As String =
         {
             "Kind", "MAIL",
             "To", pTo,
@@ -27,17 +27,17 @@ Public Class MailCom
             "App", appName,
             "Version", appVer
         }
-        Dim postda As New System.Text.StringBuilder()
+        Dim postData As New System.Text.StringBuilder()
 
-        For I = 0 To PostArraybf.Length - 2 Step 2
-            If postda.Length > 0 Then postda.Append("&")
+        For I = 0 To PostFields.Length - 2 Step 2
+            If postData.Length > 0 Then postData.Append("&")
             ' Appending "" turns a Nothing value into an empty string before escaping.
-            postda.Append(Uri.EscapeDataString(PostArraybf(I))).
-                Append("=").Append(EscapeNagai(PostArraybf(I + 1) & ""))
+            postData.Append(Uri.EscapeDataString(PostFields(I))).
+                Append("=").Append(EscapeNagai(PostFields(I + 1) & ""))
         Next
 
         ' Escaped text holds only ASCII characters, so ASCII encoding loses nothing.
-        Dim PostArray As Byte() = System.Text.Encoding.ASCII.GetBytes(postda.ToString)
+        Dim PostArray As Byte() = System.Text.Encoding.ASCII.GetBytes(postData.ToString)
         Dim req = CType(HttpWebRequest.Create(pUrl), HttpWebRequest)
         req.Method = "POST"
         req.ContentType = "application/x-www-form-urlencoded"
