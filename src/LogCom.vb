@@ -24,7 +24,7 @@ Public Class LogCom
     End Sub
     Public Function GetLogDirPath() As String
 
-        Return (_LogDir)
+        Return _LogDir
 
     End Function
     ''' <summary>
@@ -32,23 +32,23 @@ Public Class LogCom
     ''' remaining deletions silently.
     ''' </summary>
     Public Sub LogFileDelete()
-        Dim bfFiles As System.IO.FileInfo()
+        Dim logFiles As System.IO.FileInfo()
         Try
             If My.Computer.FileSystem.DirectoryExists(_LogDir) = True Then
-                Dim GoseiYmd As String, FileYmd As String
-                GoseiYmd = Format(DateAdd(DateInterval.Day, -30, Now), "yyyyMMdd")
+                Dim LimitYmd As String, FileYmd As String
+                LimitYmd = Format(DateAdd(DateInterval.Day, -30, Now), "yyyyMMdd")
                 Dim di As New System.IO.DirectoryInfo(_LogDir)
                 ' The pattern also matches the _Error and per-thread logs, which age out the same
                 ' way.
-                bfFiles = di.GetFiles(_AppName & "*.log")
+                logFiles = di.GetFiles(_AppName & "*.log")
                 ' An empty array has UBound -1, so the loop does nothing.
-                For f = 0 To UBound(bfFiles)
-                    FileYmd = Mid(bfFiles(f).Name, Len(_AppName) + 1, 8)
+                For f = 0 To UBound(logFiles)
+                    FileYmd = Mid(logFiles(f).Name, Len(_AppName) + 1, 8)
                     ' Fixed-width digit strings compare correctly as text. The digit check keeps
                     ' <app>.log, whose slice is ".log".
-                    If FileYmd Like "########" And FileYmd <= GoseiYmd Then
+                    If FileYmd Like "########" And FileYmd <= LimitYmd Then
                         ' FileIO.FileSystem directly: Mono's My.Computer proxy of this overload deletes a folder instead.
-                        FileIO.FileSystem.DeleteFile(bfFiles(f).FullName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                        FileIO.FileSystem.DeleteFile(logFiles(f).FullName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                     End If
                 Next f
             End If
@@ -122,7 +122,7 @@ Public Class LogCom
                 SyncLock _WriteLock
                     FNum = FreeFile()
                     Call FileOpen(FNum, _LogDir & "\" & _AppName & Mid(dt, 1, 8) & "_" & pThreadNo & ".log", OpenMode.Append)
-                    Call PrintLine(FNum, (naiyoW))
+                    Call PrintLine(FNum, naiyoW)
                     Call FileClose(FNum)
                 End SyncLock
             End If
@@ -148,7 +148,7 @@ Public Class LogCom
                 SyncLock _WriteLock
                     FNum = FreeFile()
                     Call FileOpen(FNum, _LogDir & "\" & _AppName & ".log", OpenMode.Append)
-                    Call PrintLine(FNum, (DtStr))
+                    Call PrintLine(FNum, DtStr)
                     Call FileClose(FNum)
                 End SyncLock
             End If
