@@ -30,7 +30,7 @@ Public Class RoundingCom
                 Case 0  '切り捨て
                     RtnKin = Fix(pKin / 100) * 100
                 Case 1  'すべて切り上げ
-                    RtnKin = Math.Ceiling(CType(pKin / 100, Decimal)) * 100
+                    RtnKin = Math.Ceiling(pKin / 100) * 100
                 Case 2  '四捨五入［ただし50以上は切り上げ］
                     ' For negative amounts Mod is negative, so cases 2 and 3 always take this
                     ' branch and move toward zero, e.g. -1260 gives -1200.
@@ -93,10 +93,10 @@ Public Class RoundingCom
 
         ' Converting to Decimal first keeps binary noise out of the truncation, so 0.29 stays 0.29
         ' instead of becoming 0.28.
-        Dim dCoef As Decimal = CType(dValue, Decimal)
-        Dim iCoef As Decimal = CType(Math.Pow(10, iDigits), Decimal)
+        Dim decValue As Decimal = CType(dValue, Decimal)
+        Dim rate As Decimal = CType(Math.Pow(10, iDigits), Decimal)
 
-        Return CType(Fix(dCoef * iCoef) / iCoef, Double)
+        Return CType(Fix(decValue * rate) / rate, Double)
     End Function
 
 End Class
