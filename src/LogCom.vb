@@ -93,9 +93,11 @@ Public Class LogCom
                     DtStr = "[" & Mid(dt, 9, 2) & ":" & Mid(dt, 11, 2) & ":" & Mid(dt, 13, 2) & "] " & pNaiyo & vbCrLf
                     Dim LogFile As String
                     LogFile = _LogDir & "\" & _AppName & Mid(dt, 1, 8) & "_Error.log"
-                    Using sw As New System.IO.StreamWriter(LogFile, True, System.Text.Encoding.GetEncoding("shift_jis"))
-                        sw.Write(DtStr)
-                    End Using
+                    SyncLock _WriteLock
+                        Using sw As New System.IO.StreamWriter(LogFile, True, System.Text.Encoding.GetEncoding("shift_jis"))
+                            sw.Write(DtStr)
+                        End Using
+                    End SyncLock
                 End If
             Catch ex2 As Exception
 
